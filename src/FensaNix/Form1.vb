@@ -512,6 +512,7 @@ Public Class Form1
 
             Timer1.Enabled = True
             Timer1.Start()
+            tmrPark.Start()
 
         Else
 

@@ -378,10 +378,11 @@ Namespace ASCOM.FensaNix
 
                     connectedState = True
                     msgwnd.reallyclosing = False
+                    msgwnd.tmrmessage.Start()
                 Else
                     ' Teardown order is: the timer is stopped, the in pipe and then the out pipe
-                    ' are deregistered, and the window is closed with reallyclosing set. msgwnd is
-                    ' Nothing from here on.
+                    ' are deregistered, and the window is closed with reallyclosing set. A new
+                    ' msgwnd then stands ready for Connected and the next connect.
                     connectedState = False
                     msgwnd.tmrmessage.Stop()
 
@@ -399,7 +400,7 @@ Namespace ASCOM.FensaNix
                     msgwnd._OBS_OUT_PIPE = 0
                     msgwnd.reallyclosing = True
                     msgwnd.Close()
-                    msgwnd = Nothing
+                    msgwnd = New message
                 End If
             End Set
         End Property

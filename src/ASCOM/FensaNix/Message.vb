@@ -232,6 +232,9 @@ Public Class message
         If m.Msg = WM_DEVICECHANGE Then
             Dlg_OnDeviceChange(m)
         End If
+        If m.Msg = AHID_DATARECEIVED Then
+            Dlg_OnDataReceived(m)
+        End If
         MyBase.WndProc(m)
     End Sub
     'Reading from ahid1 pipe
