@@ -733,6 +733,7 @@ Namespace ASCOM.FensaNix
                             addOnePerIter = 2
                         End If
                     End If
+                    emptybufferin()
                     ' inprogress is cleared before the refusal, so ShutterStatus stops reporting
                     ' moving. If the pier is configured, it has already been lowered by this
                     ' point.
