@@ -363,6 +363,7 @@ Public Class ProgramTests
                    Assert.Equal("8", Part(Of TextBox)(form, "txtPierdown").Text)
                    Assert.True(Part(Of CheckBox)(form, "chkPier").Checked)
                    Assert.Equal("123", Part(Of TextBox)(form, "txtCounterOpen").Text)
+                   Assert.Equal("Enabled Mount Control", Part(Of CheckBox)(form, "chk_mount").Text)
                    form.Dispose()
                End Sub)
     End Sub
