@@ -191,6 +191,7 @@ Public Class ProgramTests
     <Fact>
     Public Sub TelescopeIsChosenConnectedParkedAndUnparked()
         Ui.Run(Sub()
+                   Settings()("scopechoice") = "Scope State"
                    Dim form As Form1 = Connected()
                    Call New Profile With {.DeviceType = "Telescope"}.Register(Scope, "Test mount")
                    Dim mount As CheckBox = Part(Of CheckBox)(form, "chk_mount")
@@ -369,13 +370,22 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub ExitClosesTheProgram()
+    Public Sub ExitEndsTheProgramEvenWhenClickedWhileAPollPumpsMessages()
+        Dim closed As Boolean
         Ui.Run(Sub()
-                   Dim form As New Form1()
-                   form.Show()
-                   Part(Of Button)(form, "Button1").PerformClick()
-                   Assert.True(form.IsDisposed)
+                   Dim app As WindowsFormsApplicationBase = CType(Activator.CreateInstance(GetType(Form1).Assembly.GetType("My.MyApplication"), True), WindowsFormsApplicationBase)
+                   Dim look As New Timer With {.Interval = 300}
+                   AddHandler look.Tick, Sub()
+                                             look.Stop()
+                                             Dim opened As Form = Application.OpenForms.Cast(Of Form)().First()
+                                             Part(Of Button)(opened, "Button1").PerformClick()
+                                             closed = opened.IsDisposed
+                                             Application.DoEvents()
+                                         End Sub
+                   look.Start()
+                   app.Run({})
                End Sub)
+        Assert.True(closed)
     End Sub
 
 End Class

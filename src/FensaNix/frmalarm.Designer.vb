@@ -54,7 +54,6 @@ Partial Class frmalarm
         Me.AcceptButton = Me.OK_Button
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.BackColor = System.Drawing.Color.Black
         Me.ClientSize = New System.Drawing.Size(284, 111)
         Me.Controls.Add(Me.OK_Button)
         Me.Controls.Add(Me.lblAlarm)
