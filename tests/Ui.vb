@@ -117,8 +117,17 @@ Public Module Ui
 
     ''' <summary>Plugs in the controller with this state (see stubs/AHid/ahid.c).</summary>
     Public Sub Plug(Optional roof As String = "closed", Optional inputs As String = "0000", Optional config As String = "0000")
-        File.WriteAllText(DeviceFile, "attached=1" & vbLf & "roof=" & roof & vbLf & "inputs=" & inputs & vbLf & "config=" & config &
-                          vbLf & "relays=000" & vbLf & "manual=0" & vbLf & "travel=600" & vbLf)
+        WriteDevice({"attached=1", "roof=" & roof, "inputs=" & inputs, "config=" & config, "relays=000", "manual=0", "travel=600"})
+    End Sub
+
+    ''' <summary>Writes the state file whole, as the stand-in does, so that it is never read half written.</summary>
+    Private Sub WriteDevice(lines As String())
+        File.WriteAllLines(DeviceFile & ".new", lines)
+        If File.Exists(DeviceFile) Then
+            File.Replace(DeviceFile & ".new", DeviceFile, Nothing)
+        Else
+            File.Move(DeviceFile & ".new", DeviceFile)
+        End If
     End Sub
 
     Public Sub Unplug()
@@ -130,7 +139,7 @@ Public Module Ui
     End Function
 
     Public Sub SetState(key As String, value As String)
-        File.WriteAllLines(DeviceFile, File.ReadAllLines(DeviceFile).Select(Function(line) If(line.StartsWith(key & "="), key & "=" & value, line)).ToArray())
+        WriteDevice(File.ReadAllLines(DeviceFile).Select(Function(line) If(line.StartsWith(key & "="), key & "=" & value, line)).ToArray())
     End Sub
 
     ''' <summary>A control, timer or field of a form, found by its name.</summary>

@@ -119,14 +119,18 @@ static controller read_state(void)
     return c;
 }
 
+/* Writes a new file and renames it over the old, so that no reader sees it half written. */
 static void write_state(const controller *c)
 {
-    FILE *f = fopen(state_path(), "w");
+    char temp[4200];
+    snprintf(temp, sizeof temp, "%s.new", state_path());
+    FILE *f = fopen(temp, "w");
     if (!f)
         return;
     fprintf(f, "attached=%s\nroof=%s\ninputs=%s\nconfig=%s\nrelays=%s\nmanual=%s\ntravel=%ld\n",
             c->attached, c->roof, c->inputs, c->config, c->relays, c->manual, c->travel);
     fclose(f);
+    rename(temp, state_path());
 }
 
 /* A digit of a 0/1 string, as the byte the controller sends. */
