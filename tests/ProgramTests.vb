@@ -231,6 +231,14 @@ Public Class ProgramTests
                    Assert.Equal({"Connect the telescope first"}, Shown)
 
                    ConnectScope(form)
+                   Part(Of CheckBox)(form, "chkSkipUnpark").Checked = True
+                   Part(Of CheckBox)(form, "chkPier").Checked = False
+                   Part(Of Button)(form, "Button2").PerformClick()
+                   Assert.True(Part(Of Telescope)(form, "myscope").AtPark)
+                   Assert.Equal("open", State("roof"))
+                   Assert.Equal("000", State("relays"))
+
+                   Part(Of CheckBox)(form, "chkSkipUnpark").Checked = False
                    Part(Of CheckBox)(form, "chkPier").Checked = True
                    Part(Of TextBox)(form, "txtPier").Text = "1"
                    Part(Of Button)(form, "Button2").PerformClick()
