@@ -187,15 +187,14 @@ static void roof_position(unsigned char cmd, const controller *c)
     report(cmd, !strcmp(c->roof, "closed"), 0, 0, !strcmp(c->roof, "open"));
 }
 
-static void start_move(unsigned char cmd, int opening)
+static void start_move(controller *c, unsigned char cmd, int opening)
 {
-    controller c = read_state();
-    if (!strcmp(c.roof, opening ? "open" : "closed")) {
+    if (!strcmp(c->roof, opening ? "open" : "closed")) {
         report(cmd, opening ? 0x25 : 0x26, 0, 0, 0);
         return;
     }
-    field(c.roof, sizeof c.roof, "moving");
-    write_state(&c);
+    field(c->roof, sizeof c->roof, "moving");
+    write_state(c);
     move.active = 1;
     move.opening = opening;
     move.cmd = cmd;
@@ -204,65 +203,62 @@ static void start_move(unsigned char cmd, int opening)
 }
 
 /* Sends the progress pulses that are due, and ends the move after the full travel. */
-static void run_move(void)
+static void run_move(controller *c)
 {
-    controller c = read_state();
     double elapsed = now_ms() - move.start;
-    int due = c.travel > 0 ? (int)(elapsed * PULSES / c.travel) : PULSES;
+    int due = c->travel > 0 ? (int)(elapsed * PULSES / c->travel) : PULSES;
     while (move.sent < PULSES && move.sent < due) {
         report(move.cmd, 0x41, 0, 0, 0);
         move.sent++;
     }
-    if (move.sent == PULSES && elapsed >= c.travel) {
-        field(c.roof, sizeof c.roof, move.opening ? "open" : "closed");
-        write_state(&c);
+    if (move.sent == PULSES && elapsed >= c->travel) {
+        field(c->roof, sizeof c->roof, move.opening ? "open" : "closed");
+        write_state(c);
         move.active = 0;
         report(move.cmd, move.opening ? 0x25 : 0x26, 0, 0, 0);
     }
 }
 
-static void set_relay(int relay, char on)
+static void set_relay(controller *c, int relay, char on)
 {
-    controller c = read_state();
     if (relay >= 3 && relay <= 5) {
-        c.relays[relay - 3] = on;
-        write_state(&c);
+        c->relays[relay - 3] = on;
+        write_state(c);
     }
 }
 
-static void command(const unsigned char *b)
+static void command(const unsigned char *b, controller *c)
 {
-    controller c = read_state();
     switch (b[0]) {
     case 0x44:
-        report(0x44, bit(c.config, 0), bit(c.config, 1), bit(c.config, 2), bit(c.config, 3));
+        report(0x44, bit(c->config, 0), bit(c->config, 1), bit(c->config, 2), bit(c->config, 3));
         break;
     case 0x45:
         for (int i = 0; i < 4; i++)
-            c.config[i] = b[i + 1] ? '1' : '0';
-        c.config[4] = 0;
-        write_state(&c);
+            c->config[i] = b[i + 1] ? '1' : '0';
+        c->config[4] = 0;
+        write_state(c);
         break;
     case 0x46:
     case 0x47:
-        roof_position(b[0], &c);
+        roof_position(b[0], c);
         break;
     case 0x48:
-        report(0x48, bit(c.inputs, 0), bit(c.inputs, 1), bit(c.inputs, 2), bit(c.inputs, 3));
+        report(0x48, bit(c->inputs, 0), bit(c->inputs, 1), bit(c->inputs, 2), bit(c->inputs, 3));
         break;
     case 0x50:
     case 0x52:
-        start_move(b[0], 1);
+        start_move(c, b[0], 1);
         break;
     case 0x5A:
     case 0x5C:
-        start_move(b[0], 0);
+        start_move(c, b[0], 0);
         break;
     case 0x32:
-        set_relay(b[1], '1');
+        set_relay(c, b[1], '1');
         break;
     case 0x34:
-        set_relay(b[1], '0');
+        set_relay(c, b[1], '0');
         break;
     }
 }
@@ -281,7 +277,7 @@ static void *watch(void *unused)
         if (c.present && strcmp(c.manual, last.manual))
             report(strcmp(c.manual, "1") ? 0x4C : 0x4B, 0, 0, 0, 0);
         if (move.active)
-            run_move();
+            run_move(&c);
         last = c;
         pthread_mutex_unlock(&lock);
     }
@@ -366,14 +362,15 @@ int AHid_Write(void *handle, const unsigned char *buffer, unsigned int count, un
     unsigned char b[REPORT_SIZE] = {0};
     pthread_mutex_lock(&lock);
     pipe_slot *p = slot(handle);
+    controller c = read_state();
     *written = 0;
     if (!p || p->type == REP_TYPE_INT_IN)
         result = AHID_WRONG_PARAMETER;
-    else if (!read_state().present)
+    else if (!c.present)
         result = AHID_IO_ERROR;
     else {
         memcpy(b, buffer, count < REPORT_SIZE ? count : REPORT_SIZE);
-        command(b);
+        command(b, &c);
         *written = count;
     }
     pthread_mutex_unlock(&lock);
