@@ -230,7 +230,7 @@ Public Class DriverTests
 
     <Fact>
     Public Sub TraceLogsTheDriversCallsOnlyWhenItIsOn()
-        Dim log As String = Path.Combine(Ui.Folder, "profile", "Logs", "FensaNix.log")
+        Dim log As String = Path.Combine(Ui.ProfileFolder, "Logs", "FensaNix.log")
         Ui.Run(Sub()
                    Assert.Equal("ValdaniaRoof", Created("Trace Level=False").Name)
                    Assert.False(File.Exists(log))

@@ -12,6 +12,7 @@ Public Module Ui
 
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "fensanix-tests-" & Process.GetCurrentProcess().Id)
     Public ReadOnly DeviceFile As String = Path.Combine(Folder, "controller")
+    Public ReadOnly ProfileFolder As String = Path.Combine(Folder, "profile")
     Public ReadOnly Shown As New List(Of String)
     ''' <summary>Called for each dialog; returns True when it has answered the dialog itself.</summary>
     Public Answer As Func(Of Form, Boolean)
@@ -22,7 +23,7 @@ Public Module Ui
     Sub New()
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("AHID_DEVICE", DeviceFile)
-        Environment.SetEnvironmentVariable("ASCOM_PROFILE", Path.Combine(Folder, "profile"))
+        Environment.SetEnvironmentVariable("ASCOM_PROFILE", ProfileFolder)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Folder, "settings"))
         Dim output As String = Path.GetDirectoryName(GetType(Ui).Assembly.Location)
         Environment.CurrentDirectory = output
@@ -81,8 +82,8 @@ Public Module Ui
         Shown.Clear()
         Answer = Nothing
         Unplug()
-        If Directory.Exists(Path.Combine(Folder, "profile")) Then
-            Directory.Delete(Path.Combine(Folder, "profile"), True)
+        If Directory.Exists(ProfileFolder) Then
+            Directory.Delete(ProfileFolder, True)
         End If
         Try
             Finish(Start(action))
