@@ -238,6 +238,10 @@ Public Class ProgramTests
                    Assert.Equal("open", State("roof"))
                    Assert.Equal("000", State("relays"))
 
+                   ' A shutdown without the pier leaves the next startup nothing to wait for.
+                   WaitFor(Function() Part(Of Label)(form, "lblState").Text = "Opened")
+                   Part(Of Button)(form, "btnShutdown").PerformClick()
+                   WaitFor(Function() Part(Of Label)(form, "lblState").Text = "Closed")
                    Part(Of CheckBox)(form, "chkSkipUnpark").Checked = False
                    Part(Of CheckBox)(form, "chkPier").Checked = True
                    Part(Of TextBox)(form, "txtPier").Text = "1"

@@ -1420,12 +1420,11 @@ Public Class Form1
 
         lblPark.Text = "Parked"
 
-        ' piermoving is set before the pier step, and tmrPierDown_Tick clears it when the lowering
-        ' time is up.
-        piermoving = True
-
         If chkPier.Checked = True Then
 
+            ' piermoving is set when the pier is lowered, and tmrPierDown_Tick clears it when the
+            ' lowering time is up.
+            piermoving = True
 
             Timer1.Stop()
             System.Threading.Thread.Sleep(1000)
