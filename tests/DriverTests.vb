@@ -107,6 +107,15 @@ Public Class DriverTests
 
                    dome.Connected = True
                    Assert.True(dome.Connected)
+
+                   ' Pulled out, the controller answers no poll: the driver reads disconnected, and connects again once it is back.
+                   SetState("attached", "0")
+                   Pump(2.5)
+                   Assert.False(dome.Connected)
+                   SetState("attached", "1")
+                   Pump(0.5)
+                   dome.Connected = True
+                   Assert.True(dome.Connected)
                    Leave(dome)
                End Sub)
     End Sub
@@ -146,6 +155,10 @@ Public Class DriverTests
                    Dim dome As IDomeV2 = Connected("Safe1=True", "RaisePier=True", "RaisePierSecs=1")
                    Assert.Throws(Of InvalidOperationException)(Sub() dome.OpenShutter())
                    Assert.Equal("closed", State("roof"))
+                   ' A controller that does not answer the sensor query refuses the open too.
+                   SetState("attached", "0")
+                   Assert.Throws(Of InvalidOperationException)(Sub() dome.OpenShutter())
+                   SetState("attached", "1")
 
                    SetState("inputs", "1000")
                    Dim seen As List(Of String) = Relays(AddressOf dome.OpenShutter)

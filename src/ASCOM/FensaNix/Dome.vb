@@ -88,8 +88,8 @@ Namespace ASCOM.FensaNix
 
         Dim reallyclosing As Boolean = False
         ''' <summary>
-        ''' It stays True when an open or close returns early on a 98 reply or on tmrobsbool, so
-        ''' ShutterStatus keeps reporting moving until the next open or close clears it.
+        ''' It is cleared on every way out of an open or close, including an early return on a 98
+        ''' reply or on tmrobsbool, so ShutterStatus stops reporting moving.
         ''' </summary>
         Dim inprogress As Boolean = False       'Boolean used So that when the dome is opening And closing the ShutterState returns as moving.
 
@@ -368,15 +368,22 @@ Namespace ASCOM.FensaNix
                         End If
                     End If
                     ' Both pipes must be found. A controller that answers in only one direction
-                    ' counts as absent, and connectedState stays False.
+                    ' counts as absent, and connectedState stays False. The found pipe is released
+                    ' and the window closed, and a new msgwnd stands ready for the next connect.
                     If msgwnd._connected1 = False Or msgwnd._connected2 = False Then
                         System.Windows.Forms.MessageBox.Show("No FensaNix Controller Detected.", AppName, MessageBoxButtons.OK)
                         connectedState = False
                         msgwnd.reallyclosing = True
+                        message.AHid_Deregister(msgwnd._OBS_OUT_PIPE)
+                        message.AHid_Deregister(msgwnd._OBS_IN_PIPE)
+                        msgwnd.Close()
+                        msgwnd = New message
                         Exit Property
                     End If
 
                     connectedState = True
+                    ' A device change seen before this connect no longer counts against it.
+                    msgwnd.disco = False
                     msgwnd.reallyclosing = False
                     msgwnd.tmrmessage.Start()
                 Else
@@ -697,6 +704,7 @@ Namespace ASCOM.FensaNix
                 Else
                     ignoresafe2 = False
                 End If
+                driverProfile.Dispose()
 
                 ' This is decided from the cached state, not from the device.
                 If domeShutterState = True Then
@@ -704,15 +712,20 @@ Namespace ASCOM.FensaNix
                     msgwnd._write1 = message.AHid_Write(msgwnd._OBS_OUT_PIPE, BufferOut, msgwnd._repSize1, BytesWritten)
                     emptybuffer()
                     Thread.Sleep(100)
-                    While (BufferIn8(0) <> 72)
+                    Dim echowait As Date = Date.Now.AddSeconds(1)
+                    While (BufferIn8(0) <> 72) And Date.Now < echowait
                         Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
                     End While
                     ' addOnePerIter only ever holds 1 or 2 here, and 2 means the move is refused.
-                    ' Each sensor is tested against its Safe flag. With the flag "False", a 1 in
-                    ' that byte blocks the move. With "True", a 0 blocks it. Any other byte value
-                    ' blocks nothing. Example: Safe1 "False" and Safe2 "True" with reply bytes 1
-                    ' and 2 of 0 and 1 lets the close go ahead, but 0 and 0 throws.
+                    ' No echo within a second refuses it. Otherwise each sensor is tested against
+                    ' its Safe flag. With the flag "False", a 1 in that byte blocks the move. With
+                    ' "True", a 0 blocks it. Any other byte value blocks nothing. Example: Safe1
+                    ' "False" and Safe2 "True" with reply bytes 1 and 2 of 0 and 1 lets the close go
+                    ' ahead, but 0 and 0 throws.
                     addOnePerIter = 1
+                    If BufferIn8(0) <> 72 Then
+                        addOnePerIter = 2
+                    End If
                     If BufferIn8(1) = 1 Then
                         If ignoresafe1 = False Then
                             addOnePerIter = 2
@@ -760,17 +773,19 @@ Namespace ASCOM.FensaNix
                             Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
 
                             ' A 38 ends the wait and the roof is marked closed. A 98, or
-                            ' tmrobsbool being set, returns at once and leaves the cached state
-                            ' and inprogress as they were. Running out of passes falls through and
+                            ' tmrobsbool being set, clears inprogress and returns at once, leaving
+                            ' the cached state as it was. Running out of passes falls through and
                             ' marks the roof closed, the same as a 38.
                             If BufferIn8(1) = 38 Then
                                 loopcont = False
                                 Exit Do
                             ElseIf BufferIn8(1) = 98 Then
                                 loopcont = False
+                                inprogress = False
                                 Return
                             ElseIf (msgwnd.tmrobsbool = True) Then
                                 loopcont = False
+                                inprogress = False
                                 Return
                             End If
                             If loopnumber <= 0 Then
@@ -835,6 +850,7 @@ Namespace ASCOM.FensaNix
                 Else
                     ignoresafe2 = False
                 End If
+                driverProfile.Dispose()
 
                 inprogress = True           ' Dome is in Motion so ShutterState returns Moving 
 
@@ -844,12 +860,16 @@ Namespace ASCOM.FensaNix
                     emptybuffer()
                     Thread.Sleep(100)
 
-                    While (BufferIn8(0) <> 72)
+                    Dim echowait As Date = Date.Now.AddSeconds(1)
+                    While (BufferIn8(0) <> 72) And Date.Now < echowait
                         Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
                     End While
-                    ' Same sensor rule as in CloseShutter: a "False" Safe flag refuses on a 1 in
-                    ' its byte, a "True" flag refuses on a 0.
+                    ' Same rule as in CloseShutter: no echo within a second refuses, a "False" Safe
+                    ' flag refuses on a 1 in its byte, a "True" flag refuses on a 0.
                     addOnePerIter = 1
+                    If BufferIn8(0) <> 72 Then
+                        addOnePerIter = 2
+                    End If
                     If BufferIn8(1) = 1 Then
                         If ignoresafe1 = False Then
                             addOnePerIter = 2
@@ -898,7 +918,7 @@ Namespace ASCOM.FensaNix
                         Do
                             Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
 
-                            ' A 37 ends the wait. A 98 returns at once with inprogress left True,
+                            ' A 37 ends the wait. A 98 clears inprogress and returns at once, with
                             ' the pier not raised and the cached state unchanged. Running out of
                             ' passes carries on as if the open had completed.
                             If BufferIn8(1) = 37 Then
@@ -906,6 +926,7 @@ Namespace ASCOM.FensaNix
                                 Exit Do
                             ElseIf BufferIn8(1) = 98 Then
                                 loopcont = False
+                                inprogress = False
                                 Return
                             End If
                             loopnumber = loopnumber - 1
@@ -990,8 +1011,7 @@ Namespace ASCOM.FensaNix
         ''' While an open or close is in progress this reports moving without touching the device.
         ''' Otherwise it asks the controller for status and, on a reply, updates the cached state
         ''' and the window's lamps. If no echo arrives within 1000 reads, the cached state is
-        ''' returned. When not connected, no branch assigns a value, so the enum's default value is
-        ''' returned.
+        ''' returned. When not connected, it throws NotConnectedException.
         ''' </summary>
         Public ReadOnly Property ShutterStatus() As ASCOM.DeviceInterface.ShutterState Implements IDomeV2.ShutterStatus
             Get
@@ -1003,6 +1023,7 @@ Namespace ASCOM.FensaNix
                 Dim BytesRead As UInteger
                 Dim loopint As Int64
 
+                CheckConnected("ShutterStatus")
                 If connectedState = True Then
                     If inprogress = True Then
                         ShutterStatus = ASCOM.DeviceInterface.ShutterState.shutterMoving
@@ -1157,7 +1178,7 @@ Namespace ASCOM.FensaNix
                         driverProfile.WriteValue(driverID, "Safe2", "False")
                     End If
                     If driverProfile.GetValue(driverID, "Alarm1") = Nothing Then
-                        driverProfile.CreateSubKey(driverID, "Alarm2")
+                        driverProfile.CreateSubKey(driverID, "Alarm1")
                         driverProfile.WriteValue(driverID, "Alarm1", "False")
                     End If
                     If driverProfile.GetValue(driverID, "Alarm2") = Nothing Then

@@ -9,7 +9,7 @@ Public Class message
     Private Declare Function LoadLibrary Lib "kernel32" _
        Alias "LoadLibraryA" _
        (<MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpLibFileName As String) _
-       As Long
+       As IntPtr
 
     ''' <summary>
     ''' Cdecl must match the library exports, or the stack is left unbalanced after each call.
@@ -33,7 +33,7 @@ Public Class message
     Public Shared Function AHid_Request(ByVal Intf As IntPtr) As Integer
     End Function
     <DllImport("AHid.dll", EntryPoint:="AHid_Attached", CallingConvention:=CallingConvention.Cdecl)> _
-    Public Shared Function AHid_Attached(ByVal Intf As IntPtr, ByVal Wparam As UInt32, ByVal Lparam As UInt32) As Integer
+    Public Shared Function AHid_Attached(ByVal Intf As IntPtr, ByVal Wparam As IntPtr, ByVal Lparam As IntPtr) As Integer
     End Function
     <DllImport("AHid.dll", EntryPoint:="AHid_Find", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Function AHid_Find(ByVal Intf As IntPtr) As Integer
@@ -116,7 +116,7 @@ Public Class message
         Dim DllLocation As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), folder, "AHid.dll")
         ' Loading the library by its full path first means the later AHid.dll imports bind to this
         ' already loaded module. A zero handle means the load failed.
-        If LoadLibrary(DllLocation) = 0 Then 'an error occurred
+        If LoadLibrary(DllLocation) = IntPtr.Zero Then 'an error occurred
             Throw New System.ComponentModel.Win32Exception()
         End If
     End Sub
@@ -124,11 +124,11 @@ Public Class message
     Protected Sub Dlg_OnCreate(ByRef m As System.Windows.Forms.Message)
         Dim name() As Byte = System.Text.Encoding.ASCII.GetBytes("YOUR_AHID_LICENSE_KEY") ' licence key for the AHid dll
         'begin windows register code
-        LoadAHidDll() '<== force the dll to load
 
-        ' The catch covers exceptions thrown by the call, such as the library not being found. The
-        ' returned status is not checked.
+        ' The catch covers exceptions thrown by the load and the call, such as the library not being
+        ' found. The returned status is not checked.
         Try
+            LoadAHidDll() '<== force the dll to load
             AHid_Init(m.HWnd, name)
         Catch
             MessageBox.Show("An important application component could not be found!", "Error!", MessageBoxButtons.OK)
@@ -278,8 +278,10 @@ Public Class message
         roofstate = 0
         ' The loop waits until a reply sets roofstate; on a "G" reply Dlg_OnDataReceived sets it
         ' to 1 or 2. DoEvents keeps the message pump running so that reply can be handled during
-        ' the wait.
-        While roofstate = 0
+        ' the wait. It waits half a second at most, so a controller that does not answer leaves
+        ' roofstate 0, and the lamps and DomeState as they were.
+        Dim replywait As Date = Date.Now.AddMilliseconds(500)
+        While roofstate = 0 And Date.Now < replywait
             Application.DoEvents()
         End While
 
@@ -290,7 +292,7 @@ Public Class message
                 observer.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "True") 'THE DOME IS OPEN
                 lblOpen.BackColor = Color.DarkRed
                 LblClose.BackColor = Color.Green
-            Else
+            ElseIf roofstate = 2 Then
                 observer.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "False") 'DOME IS CLOSED
                 lblOpen.BackColor = Color.Green
                 LblClose.BackColor = Color.DarkRed
@@ -298,6 +300,7 @@ Public Class message
         Catch ex As Exception
 
         End Try
+        observer.Dispose()
 
 
         '---------------------VALDANIA ROOF STATUS---------------------------
