@@ -122,6 +122,9 @@ Public Class ProgramTests
                    Assert.Equal(Color.DarkRed, Part(Of Label)(form, "lS1").BackColor)
                    SetState("manual", "1")
                    WaitFor(Function() Not Part(Of Timer)(form, "Timer1").Enabled)
+                   SetState("manual", "0")
+                   SetState("roof", "closed")
+                   WaitFor(Function() label.Text = "Closed")
                    Leave(form)
                End Sub)
     End Sub
@@ -200,6 +203,8 @@ Public Class ProgramTests
                    mount.Checked = False
                    Assert.False(Part(Of Button)(form, "btnChoose").Enabled)
                    mount.Checked = True
+                   Part(Of Button)(form, "btnPark").PerformClick()
+                   Assert.Equal({"Connect the telescope first"}, Shown)
 
                    Ui.Answer = Function(dialog)
                                    dialog.Controls.OfType(Of ListBox)().Single().SelectedItem = Scope
@@ -268,6 +273,21 @@ Public Class ProgramTests
                    Assert.True(Part(Of Telescope)(form, "myscope").AtPark)
                    Assert.Equal("closed", State("roof"))
                    Assert.Equal("000", State("relays"))
+
+                   ' Again with the roof closed, clearing the lowering time after two seconds: the pier stops and the roof stays closed.
+                   WaitFor(Function() Part(Of Label)(form, "lblState").Text = "Closed")
+                   Part(Of TextBox)(form, "txtPierdown").Text = "5"
+                   Dim edit As New Timer With {.Interval = 50}
+                   AddHandler edit.Tick, Sub()
+                                             If Part(Of Integer)(form, "secondcount") >= 2 Then
+                                                 edit.Stop()
+                                                 Part(Of TextBox)(form, "txtPierdown").Text = ""
+                                             End If
+                                         End Sub
+                   edit.Start()
+                   Part(Of Button)(form, "btnShutdown").PerformClick()
+                   Assert.Equal("closed", State("roof"))
+                   Assert.Equal("000", State("relays"))
                    Leave(form)
                End Sub)
     End Sub
@@ -292,6 +312,12 @@ Public Class ProgramTests
                    Part(Of Button)(form, "btn_Raise").PerformClick()
                    Pump(1.5)
                    Assert.Equal("open", State("roof"))
+
+                   ' A reading that is no Boolean counts as unsafe.
+                   weather.WriteValue(monitor, "IsSafe", "True")
+                   WaitFor(Function() Part(Of Label)(form, "lblWeather").Text = "Safe")
+                   weather.WriteValue(monitor, "IsSafe", "Unknown")
+                   WaitFor(Function() State("roof") = "closed" AndAlso Part(Of Label)(form, "lblWeather").Text = "Unsafe")
                    Leave(form)
                End Sub)
     End Sub
@@ -302,6 +328,10 @@ Public Class ProgramTests
                    Dim form As Form1 = Connected(inputs:="0010", config:="0010")
                    Dim alarm As Button = Part(Of Button)(form, "btn_alarm")
                    Part(Of Timer)(form, "tmralarm").Interval = 100
+                   alarm.PerformClick()
+                   alarm.PerformClick()
+                   Pump(0.5)
+                   Assert.Equal("Set Alarm", alarm.Text)
                    alarm.PerformClick()
                    Assert.Equal("Activating", alarm.Text)
                    WaitFor(Function() alarm.Text = "Active")

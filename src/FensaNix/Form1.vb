@@ -43,7 +43,7 @@ Public Class Form1
 
 
     Private Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" _
-     (ByVal lpLibFileName As String) As Long
+     (ByVal lpLibFileName As String) As IntPtr
     <DllImport("AHid.dll", EntryPoint:="AHid_Init", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Function AHid_Init(ByVal Wnd As IntPtr, ByVal Parm1 As Byte()) As Integer
     End Function
@@ -65,7 +65,7 @@ Public Class Form1
     Public Shared Function AHid_Request(ByVal Intf As IntPtr) As Integer
     End Function
     <DllImport("AHid.dll", EntryPoint:="AHid_Attached", CallingConvention:=CallingConvention.Cdecl)> _
-    Public Shared Function AHid_Attached(ByVal Intf As IntPtr, ByVal Wparam As UInt32, ByVal Lparam As UInt32) As Integer
+    Public Shared Function AHid_Attached(ByVal Intf As IntPtr, ByVal Wparam As IntPtr, ByVal Lparam As IntPtr) As Integer
     End Function
     <DllImport("AHid.dll", EntryPoint:="AHid_Find", CallingConvention:=CallingConvention.Cdecl)> _
     Public Shared Function AHid_Find(ByVal Intf As IntPtr) As Integer
@@ -173,9 +173,9 @@ Public Class Form1
 
         ' The DLL is picked from the x64 or x86 subfolder to match the process bitness.
         Dim dllPath As String = Path.Combine(Application.StartupPath, If(Environment.Is64BitProcess, "x64\", "x86\"), "AHid.dll")
-        Dim handle As Long = LoadLibrary(dllPath)
+        Dim handle As IntPtr = LoadLibrary(dllPath)
 
-        If handle = 0 Then
+        If handle = IntPtr.Zero Then
             Throw New Win32Exception()
         End If
 
@@ -186,10 +186,9 @@ Public Class Form1
         Dim licenseKey As Byte() = Encoding.ASCII.GetBytes("YOUR_AHID_LICENSE_KEY")
 
         ' The DLL is loaded before the first AHid_* call, so the DllImport entries bind to this
-        ' bitness-matched copy. A load failure throws here, before the Try below.
-        LoadAHidDll()
-
+        ' bitness-matched copy. A load failure is caught below.
         Try
+            LoadAHidDll()
             ' AHid_Init is given this window's handle, and data reports then arrive in WndProc as
             ' AHID_DATARECEIVED.
             AHid_Init(m.HWnd, licenseKey)
@@ -206,7 +205,7 @@ Public Class Form1
 
         ' Both pipes are checked against the same WM_DEVICECHANGE parameters. A removal of either
         ' pipe tears down both through accesscontrol.
-        Dim outState As Integer = AHid_Attached(_OBS_OUT_PIPE, CUInt(CInt(m.WParam)), CUInt(CInt(m.LParam)))
+        Dim outState As Integer = AHid_Attached(_OBS_OUT_PIPE, m.WParam, m.LParam)
 
         If outState = AHID_DEVICE_ATTACHED Then
             _attached1 = True
@@ -216,7 +215,7 @@ Public Class Form1
         End If
 
         ' If the output pipe was reported removed above, _OBS_IN_PIPE is already 0 at this point.
-        Dim inState As Integer = AHid_Attached(_OBS_IN_PIPE, CUInt(CInt(m.WParam)), CUInt(CInt(m.LParam)))
+        Dim inState As Integer = AHid_Attached(_OBS_IN_PIPE, m.WParam, m.LParam)
 
         If inState = AHID_DEVICE_ATTACHED Then
             _attached2 = True
@@ -307,13 +306,13 @@ Public Class Form1
                 If BufferIn(1) = 0 And BufferIn(4) = 0 Then
                     roofstate = 3
                 End If
+            End If
 
-                If BufferIn(0) = &H62 Then
-                    If BufferIn(1) = &H62 Then
-                        safeopen = 1
-                    Else
-                        safeopen = 2
-                    End If
+            If BufferIn(0) = &H62 Then
+                If BufferIn(1) = &H62 Then
+                    safeopen = 1
+                Else
+                    safeopen = 2
                 End If
             End If
 
@@ -349,7 +348,7 @@ Public Class Form1
 
             ' Replies to move commands: subcode &H41 adds one progress pulse, and &H25/&H26 or
             ' &H5F end the wait in btn_Raise_MouseDown1.
-            If BufferIn(0) = &H50 Or BufferIn(0) = &H5A Or BufferIn(0) = &H52 Or BufferIn(0) = &H52 Then
+            If BufferIn(0) = &H50 Or BufferIn(0) = &H5A Or BufferIn(0) = &H52 Or BufferIn(0) = &H5C Then
                 If BufferIn(1) = &H5F Then
                     safeopen = &H5F
                 End If
@@ -368,14 +367,16 @@ Public Class Form1
                 manualmove = True
             End If
 
+            ' The end of a manual move (&H4C) starts the polling again.
             If buffer(0) = &H4C Then
                 manualmove = False
+                Timer1.Start()
             End If
 
-        End If
+            If BufferIn(0) = &H64 Then
+                Me.Text = Text & " Firware Rev: " & CStr(BufferIn(1)) & "." & CStr(BufferIn(2)) & "." & CStr(BufferIn(3))
+            End If
 
-        If BufferIn(0) = &H64 Then
-            Me.Text = Text & " Firware Rev: " & CStr(BufferIn(1)) & "." & CStr(BufferIn(2)) & "." & CStr(BufferIn(3))
         End If
 
     End Sub
@@ -631,6 +632,7 @@ Public Class Form1
             If limitchecks = False Then
                 Dim result As DialogResult = MessageBox.Show("The roof is about to open with no position check.", AppName, MessageBoxButtons.OKCancel)
                 If result = DialogResult.Cancel Then
+                    Timer1.Start()
                     Exit Sub
                 Else
                     roofdir = &H52
@@ -731,6 +733,7 @@ Public Class Form1
             If limitchecks = False Then
                 Dim result As DialogResult = MessageBox.Show("The roof is about to close with no position check.", AppName, MessageBoxButtons.OKCancel)
                 If result = DialogResult.Cancel Then
+                    Timer1.Start()
                     Exit Sub
                 Else
                     roofdir = &H5C
@@ -830,7 +833,8 @@ Public Class Form1
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
-            ' Polling stops while the controller reports a manual move (&H4B reply).
+            ' Polling stops while the controller reports a manual move (&H4B reply), until its end
+            ' (&H4C) starts it again.
             If manualmove Then
                 Timer1.Stop()
                 Exit Sub
@@ -900,7 +904,8 @@ Public Class Form1
             ' IsSafe is read from the ASCOM Profile entry of the SafetyMonitor device.
             If chkWeather.Checked Then
                 lastweatherstate = weatherstate
-                weatherstate = weatherp.GetValue(WeatherID, "IsSafe")
+                ' A value that is not a Boolean reads as unsafe.
+                Boolean.TryParse(weatherp.GetValue(WeatherID, "IsSafe"), weatherstate)
 
                 If weatherstate Then
                     lblWeather.Text = "Safe"
@@ -1044,11 +1049,16 @@ Public Class Form1
             myscope = Nothing
 
         Catch OScope As Exception
-
+            MsgBox(OScope.Message, 0, AppName)
         End Try
     End Sub
 
     Private Sub btnPark_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPark.Click
+
+        If myscope Is Nothing OrElse Not myscope.Connected Then
+            MsgBox("Connect the telescope first", 0, AppName)
+            Exit Sub
+        End If
 
         If myscope.AtPark Then
             myscope.Unpark()
@@ -1407,7 +1417,7 @@ Public Class Form1
             myscope.Park()
 
             ' This spins without pumping messages until the driver reports parked. An exception
-            ' from Park or AtPark is swallowed, and shutdown goes on to the pier and roof.
+            ' from Park or AtPark stops the shutdown before the pier and roof move.
             Do While myscope.AtPark = False
                 'Waiting for scope to park
 
@@ -1415,7 +1425,9 @@ Public Class Form1
 
 
         Catch Oscope As Exception
-
+            MsgBox("The telescope could not be parked. " & Oscope.Message, 0, AppName)
+            btnPark.Enabled = True
+            Exit Sub
         End Try
 
         lblPark.Text = "Parked"
@@ -1448,9 +1460,10 @@ Public Class Form1
         End If
 
 
-        ' Timer1 is stopped during the pier step, so lblState still reads "Pier Lowering" here.
-        ' btn_Raise_MouseDown1 takes its direction from the &H46 reply, not from this label.
-        If lblState.Text = "Opened" Or lblState.Text = "Pier Lowering" Then
+        ' Timer1 is stopped during the pier step, so lblState may read "Pier Lowering" here; the
+        ' last poll's roofstate tells whether the roof is open. btn_Raise_MouseDown1 takes its
+        ' direction from the &H46 reply, so it is called only for an open roof.
+        If roofstate = 2 Then
             btn_Raise_MouseDown1(sender, Nothing)
         End If
 
@@ -1481,6 +1494,7 @@ Public Class Form1
             btn_alarm.Text = "Activating"
 
         Else
+            tmralarm.Stop()
             alarmactive = False
             btn_alarm.Text = "Set Alarm"
 
@@ -1493,9 +1507,9 @@ Public Class Form1
         Dim writebyte As Boolean
         Dim written As UInt32
 
-        ' Ticks are 1 s apart and the stop is sent on the tick where the count already equals
+        ' Ticks are 1 s apart and the stop is sent on the tick where the count already reaches
         ' pierseconds. For example, pierseconds 5 stops the pier about 6 s after the start.
-        If secondcount = pierseconds Then
+        If secondcount >= pierseconds Then
             tmrPier.Stop()
             tmrPier.Enabled = False
             secondcount = 0
@@ -1526,10 +1540,10 @@ Public Class Form1
 
 
         ' txtPierdown is re-read on every tick, so editing it during a lowering moves the stop
-        ' point.
-        pierseconds = CInt(txtPierdown.Text)
+        ' point. A value already passed, or one that is not a number (read as 0), stops it at once.
+        pierseconds = Val(txtPierdown.Text)
 
-        If secondcount = pierseconds Then
+        If secondcount >= pierseconds Then
             tmrPierDown.Stop()
             tmrPierDown.Enabled = False
             secondcount = 0

@@ -63,6 +63,9 @@ static Display *display;
 static Atom post_atom;
 static unsigned long init_window;
 static int watching;
+/* What a device change's lParam points to, as Windows passes it: the DEV_BROADCAST_HDR of the device
+ * (size, DBT_DEVTYP_DEVICEINTERFACE, reserved). */
+static const uint32_t broadcast[3] = {sizeof broadcast, 5, 0};
 
 /* The roof move that this process commanded, run by the watcher thread. */
 static struct {
@@ -273,7 +276,8 @@ static void *watch(void *unused)
         pthread_mutex_lock(&lock);
         controller c = read_state();
         if (c.present != last.present)
-            post(init_window, WM_DEVICECHANGE, c.present ? DBT_DEVICEARRIVAL : DBT_DEVICEREMOVECOMPLETE, 0);
+            post(init_window, WM_DEVICECHANGE, c.present ? DBT_DEVICEARRIVAL : DBT_DEVICEREMOVECOMPLETE,
+                 (long)(intptr_t)broadcast);
         if (c.present && strcmp(c.manual, last.manual))
             report(strcmp(c.manual, "1") ? 0x4C : 0x4B, 0, 0, 0, 0);
         if (move.active)
@@ -396,7 +400,7 @@ int AHid_Read(void *handle, unsigned char *buffer, unsigned int count, unsigned 
     return result;
 }
 
-int AHid_Attached(void *handle, unsigned int wparam, unsigned int lparam)
+int AHid_Attached(void *handle, uintptr_t wparam, uintptr_t lparam)
 {
     int result = AHID_OK;
     (void)lparam;
