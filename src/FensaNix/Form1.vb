@@ -13,19 +13,19 @@ Namespace FensaNix
 Public Class Form1
 
     Private Const WM_CREATE = 1
-    Private Const WM_DEVICECHANGE = 537
+    Private Const WM_DEVICECHANGE = &H219
 
     ''' <summary>
     ''' Window message number handled in WndProc as an incoming data report.
     ''' </summary>
-    Private Const AHID_DATARECEIVED = 1125
+    Private Const AHID_DATARECEIVED = &H465
     Private Const AHID_REP_TYPE_INT_IN = 0
     Private Const AHID_REP_TYPE_INT_OUT = 1
     Private Const AHID_REP_TYPE_FEATURE = 2
 
 
     ''' <summary>
-    ''' AHid result codes. AHid_Find succeeding is tested as 0 (AHID_OK).
+    ''' AHid result codes. AHid_Find succeeding returns AHID_OK.
     ''' </summary>
     Private Const AHID_OK = 0
     Private Const AHID_DEVICE_ATTACHED = 1
@@ -443,25 +443,22 @@ Public Class Form1
         weatherstate = True
         lastweatherstate = True
 
-        Dim dummy As Boolean
         Dim written As UInt32
 
 
         If Not isconnected Then
 
 
-            Dim buff(8) As Byte
-
             _outputCount1 = 0
-            _vid1 = &H4D8
-            _pid1 = &HF53B
+            _vid1 = VendorID
+            _pid1 = ProductID
             _repID1 = 0
             _repSize1 = 8
             'Register Pipe
             _register1 = AHid_Register(_OBS_OUT_PIPE, _vid1, _pid1, -1, _repID1, _repSize1, AHID_REP_TYPE_INT_OUT)
 
             '-----------------------------------------------------------------------------
-            If AHid_Find(_OBS_OUT_PIPE) = 0 Then
+            If AHid_Find(_OBS_OUT_PIPE) = AHID_OK Then
                 _connected1 = True
                 _attached1 = True
             Else
@@ -474,15 +471,15 @@ Public Class Form1
             End If
 
             _inputCount2 = 0
-            _vid2 = &H4D8
-            _pid2 = &HF53B
+            _vid2 = VendorID
+            _pid2 = ProductID
             _repID2 = 0
             _repSize2 = 8
             'Register Pipe
             _register2 = AHid_Register(_OBS_IN_PIPE, _vid2, _pid2, -1, _repID2, _repSize2, AHID_REP_TYPE_INT_IN)
 
             '-----------------------------------------------------------------------------
-            If AHid_Find(_OBS_IN_PIPE) = 0 Then
+            If AHid_Find(_OBS_IN_PIPE) = AHID_OK Then
                 _connected2 = True
                 _attached2 = True
             Else
@@ -506,7 +503,7 @@ Public Class Form1
 
             ' &H44 asks for the stored switch configuration. The reply is handled later, when
             ' messages are pumped, and fills chkSafe1 to chkSafe4.
-            dummy = fillbuffer(&H44, 0, 0, 0, 0)
+            fillbuffer(&H44, 0, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
             System.Threading.Thread.Sleep(100)
@@ -580,7 +577,6 @@ Public Class Form1
         'Roof Open Sequence
 
         Dim roofdir As Byte
-        Dim writebyte As Boolean
         Dim written As UInt32
 
 
@@ -591,7 +587,7 @@ Public Class Form1
         roofstate = 0
         movecounter = 0
 
-        writebyte = fillbuffer(&H46, 0, 0, 0, 0)
+        fillbuffer(&H46, 0, 0, 0, 0)
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
 
@@ -619,7 +615,7 @@ Public Class Form1
 
 
             If safetyswitches() = False Then
-                Dim result As DialogResult = MessageBox.Show("Safety switches are not in the safe position. Cannot continue this operation.", AppName, MessageBoxButtons.OKCancel)
+                MessageBox.Show("Safety switches are not in the safe position. Cannot continue this operation.", AppName, MessageBoxButtons.OKCancel)
 
                 Exit Sub
             End If
@@ -653,7 +649,7 @@ Public Class Form1
             ' travel ends.
             If chkRelay5.Checked Then
 
-                writebyte = fillbuffer(&H32, &H5, 0, 0, 0)
+                fillbuffer(&H32, &H5, 0, 0, 0)
                 _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
                 emptybuffer()
                 lbl12v.BackColor = Color.DarkGreen
@@ -663,7 +659,7 @@ Public Class Form1
 
 
             ' &H50 opens with position checks, or &H52 without them when limitchecks is False.
-            writebyte = fillbuffer(roofdir, 0, 0, 0, 0)
+            fillbuffer(roofdir, 0, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
@@ -698,7 +694,7 @@ Public Class Form1
 
                 System.Threading.Thread.Sleep(1000)
 
-                writebyte = fillbuffer(&H34, &H5, 0, 0, 0)
+                fillbuffer(&H34, &H5, 0, 0, 0)
                 _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
                 emptybuffer()
                 lbl12v.BackColor = Color.DarkRed
@@ -722,7 +718,7 @@ Public Class Form1
             roofdir = &H5A
 
             If safetyswitches() = False Then
-                Dim result As DialogResult = MessageBox.Show("Safety switches are not in the safe position. Cannot continue this operation.", AppName, MessageBoxButtons.OKCancel)
+                MessageBox.Show("Safety switches are not in the safe position. Cannot continue this operation.", AppName, MessageBoxButtons.OKCancel)
 
                 Exit Sub
             End If
@@ -753,7 +749,7 @@ Public Class Form1
 
                 System.Threading.Thread.Sleep(1000)
 
-                writebyte = fillbuffer(&H32, &H5, 0, 0, 0)
+                fillbuffer(&H32, &H5, 0, 0, 0)
                 _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
                 emptybuffer()
                 lbl12v.BackColor = Color.DarkGreen
@@ -766,7 +762,7 @@ Public Class Form1
 
 
             ' &H5A closes with position checks, or &H5C without them.
-            writebyte = fillbuffer(roofdir, 0, 0, 0, 0)
+            fillbuffer(roofdir, 0, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
 
             emptybuffer()
@@ -798,7 +794,7 @@ Public Class Form1
 
                 System.Threading.Thread.Sleep(1000)
 
-                writebyte = fillbuffer(&H34, &H5, 0, 0, 0)
+                fillbuffer(&H34, &H5, 0, 0, 0)
                 _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
                 emptybuffer()
                 lbl12v.BackColor = Color.DarkRed
@@ -820,7 +816,6 @@ Public Class Form1
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
 
@@ -829,7 +824,7 @@ Public Class Form1
 
             ' The reply to this poll is handled later in WndProc, so the labels below show
             ' roofstate from an earlier reply.
-            writebyte = fillbuffer(&H47, 0, 0, 0, 0)
+            fillbuffer(&H47, 0, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
@@ -866,7 +861,7 @@ Public Class Form1
             End If
 
 
-            writebyte = fillbuffer(&H48, 0, 0, 0, 0)
+            fillbuffer(&H48, 0, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
@@ -941,7 +936,6 @@ Public Class Form1
                 If chkSafe4.Checked = True And lS4.BackColor <> Color.DarkGreen Then
                     btn_alarm.Text = "Alert"
                     Application.DoEvents()
-                    Dim alert As New frmalarm()
                     frmalarm.ShowDialog()
                     alarmactive = False
                 End If
@@ -949,7 +943,6 @@ Public Class Form1
                 If chkSafe4.Checked = False And lS4.BackColor = Color.DarkGreen Then
                     btn_alarm.Text = "Alert"
                     Application.DoEvents()
-                    Dim alert As New frmalarm()
                     frmalarm.ShowDialog()
                     alarmactive = False
                 End If
@@ -957,7 +950,6 @@ Public Class Form1
                 If chkSafe3.Checked = True And lS3.BackColor <> Color.DarkGreen Then
                     btn_alarm.Text = "Alert"
                     Application.DoEvents()
-                    Dim alert As New frmalarm()
                     frmalarm.ShowDialog()
                     alarmactive = False
                 End If
@@ -965,7 +957,6 @@ Public Class Form1
                 If chkSafe3.Checked = False And lS3.BackColor = Color.DarkGreen Then
                     btn_alarm.Text = "Alert"
                     Application.DoEvents()
-                    Dim alert As New frmalarm()
                     frmalarm.ShowDialog()
                     alarmactive = False
                 End If
@@ -1124,7 +1115,6 @@ Public Class Form1
 
         Dim Safe1, Safe2, Alarm1, Alarm2 As Byte
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
         Dim p As ASCOM.Utilities.Profile = New ASCOM.Utilities.Profile()
@@ -1177,7 +1167,7 @@ Public Class Form1
 
         ' &H45 carries the four flags in bytes 1 to 4, in the same order the &H44 reply reads
         ' them.
-        writebyte = fillbuffer(&H45, Safe1, Safe2, Alarm1, Alarm2)
+        fillbuffer(&H45, Safe1, Safe2, Alarm1, Alarm2)
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
 
@@ -1309,7 +1299,6 @@ Public Class Form1
         'If it is, unparks it.
         'Opens the Roof
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
 
@@ -1362,7 +1351,7 @@ Public Class Form1
                     writer.Close()
                 End If
 
-                writebyte = fillbuffer(&H32, &H3, 0, 0, 0)
+                fillbuffer(&H32, &H3, 0, 0, 0)
                 _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
                 emptybuffer()
 
@@ -1391,10 +1380,7 @@ Public Class Form1
         'Park scope
         'Close the roof
 
-        Dim safe As Byte = &H5A
-        Dim writebyte As Boolean
         Dim written As UInt32
-        Dim safecounter As Integer = 0
 
         If myscope Is Nothing Then
             MsgBox("Connect the telescope first", 0, AppName)
@@ -1442,7 +1428,7 @@ Public Class Form1
             System.Threading.Thread.Sleep(1000)
 
             ' &H32/4 starts lowering, and tmrPierDown sends &H34/4 to stop.
-            writebyte = fillbuffer(&H32, &H4, 0, 0, 0)
+            fillbuffer(&H32, &H4, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
@@ -1504,7 +1490,6 @@ Public Class Form1
 
     Private Sub tmrPier_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPier.Tick
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
         ' Ticks are 1 s apart and the stop is sent on the tick where the count already reaches
@@ -1513,7 +1498,7 @@ Public Class Form1
             tmrPier.Stop()
             tmrPier.Enabled = False
             secondcount = 0
-            writebyte = fillbuffer(&H34, &H3, 0, 0, 0)
+            fillbuffer(&H34, &H3, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
@@ -1535,7 +1520,6 @@ Public Class Form1
     End Sub
 
     Private Sub tmrPierDown_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPierDown.Tick
-        Dim writebyte As Boolean
         Dim written As UInt32
 
 
@@ -1547,7 +1531,7 @@ Public Class Form1
             tmrPierDown.Stop()
             tmrPierDown.Enabled = False
             secondcount = 0
-            writebyte = fillbuffer(&H34, &H4, 0, 0, 0)
+            fillbuffer(&H34, &H4, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
             ' This is the only place piermoving is cleared. It ends the wait loop in
@@ -1563,19 +1547,18 @@ Public Class Form1
 
     Private Sub btn12v_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn12v.Click
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
         ' r5state tracks only this button. The relay-5 switching in btn_Raise_MouseDown1 changes
         ' lbl12v but not r5state.
         If r5state Then
-            writebyte = fillbuffer(&H34, &H5, 0, 0, 0)
+            fillbuffer(&H34, &H5, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
             lbl12v.BackColor = Color.DarkRed
             r5state = False
         Else
-            writebyte = fillbuffer(&H32, &H5, 0, 0, 0)
+            fillbuffer(&H32, &H5, 0, 0, 0)
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
             lbl12v.BackColor = Color.DarkGreen
@@ -1598,10 +1581,9 @@ Public Class Form1
             writer.Close()
         End If
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
-        writebyte = fillbuffer(&H32, &H3, 0, 0, 0)
+        fillbuffer(&H32, &H3, 0, 0, 0)
 
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
@@ -1616,10 +1598,9 @@ Public Class Form1
             writer.Close()
         End If
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
-        writebyte = fillbuffer(&H34, &H3, 0, 0, 0)
+        fillbuffer(&H34, &H3, 0, 0, 0)
 
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
@@ -1643,10 +1624,9 @@ Public Class Form1
             writer.Close()
         End If
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
-        writebyte = fillbuffer(&H32, &H4, 0, 0, 0)
+        fillbuffer(&H32, &H4, 0, 0, 0)
 
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
@@ -1663,10 +1643,9 @@ Public Class Form1
             writer.Close()
         End If
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
-        writebyte = fillbuffer(&H34, &H4, 0, 0, 0)
+        fillbuffer(&H34, &H4, 0, 0, 0)
 
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
@@ -1707,10 +1686,9 @@ Public Class Form1
 
     Private Function safetyswitches() As Boolean
 
-        Dim writebyte As Boolean
         Dim written As UInt32
 
-        writebyte = fillbuffer(&H48, 0, 0, 0, 0)
+        fillbuffer(&H48, 0, 0, 0, 0)
         _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
         emptybuffer()
 
