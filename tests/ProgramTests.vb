@@ -100,7 +100,7 @@ Public Class ProgramTests
                    Part(Of Button)(form, "btn_Connect").PerformClick()
                    Assert.Equal(IntPtr.Zero, Part(Of IntPtr)(form, "_OBS_OUT_PIPE"))
                    Assert.Equal(IntPtr.Zero, Part(Of IntPtr)(form, "_OBS_IN_PIPE"))
-                   Assert.False(Part(Of Timer)(form, "Timer1").Enabled)
+                   Assert.False(Part(Of Timer)(form, "tmrPoll").Enabled)
                    Assert.False(Part(Of Button)(form, "btn_Raise").Enabled)
                    form.Dispose()
                End Sub)
@@ -121,7 +121,7 @@ Public Class ProgramTests
                    WaitFor(Function() label.Text = "Moving" AndAlso Part(Of Label)(form, "lS4").BackColor = Color.DarkGreen)
                    Assert.Equal(Color.DarkRed, Part(Of Label)(form, "lS1").BackColor)
                    SetState("manual", "1")
-                   WaitFor(Function() Not Part(Of Timer)(form, "Timer1").Enabled)
+                   WaitFor(Function() Not Part(Of Timer)(form, "tmrPoll").Enabled)
                    SetState("manual", "0")
                    SetState("roof", "closed")
                    WaitFor(Function() label.Text = "Closed")
@@ -232,13 +232,13 @@ Public Class ProgramTests
         Ui.Run(Sub()
                    Dim form As Form1 = Connected()
                    WaitFor(Function() Part(Of Label)(form, "lblState").Text = "Closed")
-                   Part(Of Button)(form, "Button2").PerformClick()
+                   Part(Of Button)(form, "btnStartup").PerformClick()
                    Assert.Equal({"Connect the telescope first"}, Shown)
 
                    ConnectScope(form)
                    Part(Of CheckBox)(form, "chkSkipUnpark").Checked = True
                    Part(Of CheckBox)(form, "chkPier").Checked = False
-                   Part(Of Button)(form, "Button2").PerformClick()
+                   Part(Of Button)(form, "btnStartup").PerformClick()
                    Assert.True(Part(Of Telescope)(form, "myscope").AtPark)
                    Assert.Equal("open", State("roof"))
                    Assert.Equal("000", State("relays"))
@@ -250,7 +250,7 @@ Public Class ProgramTests
                    Part(Of CheckBox)(form, "chkSkipUnpark").Checked = False
                    Part(Of CheckBox)(form, "chkPier").Checked = True
                    Part(Of TextBox)(form, "txtPier").Text = "1"
-                   Part(Of Button)(form, "Button2").PerformClick()
+                   Part(Of Button)(form, "btnStartup").PerformClick()
                    Assert.False(Part(Of Telescope)(form, "myscope").AtPark)
                    Assert.Equal("open", State("roof"))
                    Assert.Equal("100", State("relays"))
@@ -420,7 +420,7 @@ Public Class ProgramTests
                    AddHandler look.Tick, Sub()
                                              look.Stop()
                                              Dim opened As Form = Application.OpenForms.Cast(Of Form)().First()
-                                             Part(Of Button)(opened, "Button1").PerformClick()
+                                             Part(Of Button)(opened, "btnExit").PerformClick()
                                              closed = opened.IsDisposed
                                              Application.DoEvents()
                                          End Sub

@@ -26,16 +26,16 @@ Partial Class Form1
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
         Me.btn_Connect = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnExit = New System.Windows.Forms.Button()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
         Me.btn_Raise = New System.Windows.Forms.Button()
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.tmrPoll = New System.Windows.Forms.Timer(Me.components)
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me.chkSkipUnpark = New System.Windows.Forms.CheckBox()
         Me.txtCounterClose = New System.Windows.Forms.TextBox()
         Me.txtCounterOpen = New System.Windows.Forms.TextBox()
         Me.btnShutdown = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.btnStartup = New System.Windows.Forms.Button()
         Me.lblPark = New System.Windows.Forms.Label()
         Me.btnPark = New System.Windows.Forms.Button()
         Me.btnConnect = New System.Windows.Forms.Button()
@@ -99,15 +99,15 @@ Partial Class Form1
         Me.btn_Connect.Text = "Connect Scope"
         Me.btn_Connect.UseVisualStyleBackColor = True
         '
-        'Button1
+        'btnExit
         '
-        Me.Button1.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(589, 418)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(101, 23)
-        Me.Button1.TabIndex = 3
-        Me.Button1.Text = "Exit"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnExit.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnExit.Location = New System.Drawing.Point(589, 418)
+        Me.btnExit.Name = "btnExit"
+        Me.btnExit.Size = New System.Drawing.Size(101, 23)
+        Me.btnExit.TabIndex = 3
+        Me.btnExit.Text = "Exit"
+        Me.btnExit.UseVisualStyleBackColor = True
         '
         'GroupBox3
         '
@@ -132,9 +132,9 @@ Partial Class Form1
         Me.btn_Raise.Text = "Open"
         Me.btn_Raise.UseVisualStyleBackColor = True
         '
-        'Timer1
+        'tmrPoll
         '
-        Me.Timer1.Interval = 500
+        Me.tmrPoll.Interval = 500
         '
         'GroupBox1
         '
@@ -143,7 +143,7 @@ Partial Class Form1
         Me.GroupBox1.Controls.Add(Me.txtCounterClose)
         Me.GroupBox1.Controls.Add(Me.txtCounterOpen)
         Me.GroupBox1.Controls.Add(Me.btnShutdown)
-        Me.GroupBox1.Controls.Add(Me.Button2)
+        Me.GroupBox1.Controls.Add(Me.btnStartup)
         Me.GroupBox1.Controls.Add(Me.lblPark)
         Me.GroupBox1.Controls.Add(Me.btnPark)
         Me.GroupBox1.Controls.Add(Me.btnConnect)
@@ -201,16 +201,16 @@ Partial Class Form1
         Me.btnShutdown.Text = "Shutdown Obs"
         Me.btnShutdown.UseVisualStyleBackColor = True
         '
-        'Button2
+        'btnStartup
         '
-        Me.Button2.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)
-        Me.Button2.ForeColor = System.Drawing.Color.Black
-        Me.Button2.Location = New System.Drawing.Point(18, 103)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(134, 22)
-        Me.Button2.TabIndex = 127
-        Me.Button2.Text = "Startup Obs"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.btnStartup.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Bold)
+        Me.btnStartup.ForeColor = System.Drawing.Color.Black
+        Me.btnStartup.Location = New System.Drawing.Point(18, 103)
+        Me.btnStartup.Name = "btnStartup"
+        Me.btnStartup.Size = New System.Drawing.Size(134, 22)
+        Me.btnStartup.TabIndex = 127
+        Me.btnStartup.Text = "Startup Obs"
+        Me.btnStartup.UseVisualStyleBackColor = True
         '
         'lblPark
         '
@@ -704,7 +704,7 @@ Partial Class Form1
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.GroupBox3)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnExit)
         Me.Controls.Add(Me.btn_Connect)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -726,10 +726,10 @@ Partial Class Form1
 
     End Sub
     Friend WithEvents btn_Connect As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnExit As System.Windows.Forms.Button
     Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
     Friend WithEvents btn_Raise As System.Windows.Forms.Button
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents tmrPoll As System.Windows.Forms.Timer
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents btnChoose As System.Windows.Forms.Button
     Friend WithEvents chk_mount As System.Windows.Forms.CheckBox
@@ -752,7 +752,7 @@ Partial Class Form1
     Friend WithEvents lblClose As System.Windows.Forms.Label
     Friend WithEvents lblState As System.Windows.Forms.Label
     Friend WithEvents btnShutdown As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents btnStartup As System.Windows.Forms.Button
     Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
     Friend WithEvents lblWeather As System.Windows.Forms.Label
     Friend WithEvents Label15 As System.Windows.Forms.Label

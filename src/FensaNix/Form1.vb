@@ -145,7 +145,7 @@ Public Class Form1
     Dim loggingenabled = False
     ''' <summary>
     ''' 0 = waiting for a reply, 1 = closed, 2 = opened, 3 = neither limit reported, matching the
-    ''' labels in Timer1_Tick.
+    ''' labels in tmrPoll_Tick.
     ''' </summary>
     Dim roofstate As Integer
     ''' <summary>
@@ -283,15 +283,15 @@ Public Class Form1
                 End If
 
                 ' Both limit bytes zero means neither end is reported. roofstate 3 makes
-                ' btn_Raise_MouseDown1 return without moving.
+                ' btn_Raise_Click return without moving.
                 If BufferIn(1) = 0 And BufferIn(4) = 0 Then
                     roofstate = 3
                     MsgBox("Roof is not open or closed", MsgBoxStyle.OkOnly, AppName)
-                    Timer1.Start()
+                    tmrPoll.Start()
                 End If
             End If
 
-            ' The &H47 reply answers the Timer1 poll. Byte 1 = 1 gives closed and byte 4 = 1 gives
+            ' The &H47 reply answers tmrPoll's poll. Byte 1 = 1 gives closed and byte 4 = 1 gives
             ' opened. If both are 1, the later test wins and the state is 2. If neither matches,
             ' roofstate is left unchanged.
             If BufferIn(0) = &H47 Then
@@ -347,7 +347,7 @@ Public Class Form1
             End If
 
             ' Replies to move commands: subcode &H41 adds one progress pulse, and &H25/&H26 or
-            ' &H5F end the wait in btn_Raise_MouseDown1.
+            ' &H5F end the wait in btn_Raise_Click.
             If BufferIn(0) = &H50 Or BufferIn(0) = &H5A Or BufferIn(0) = &H52 Or BufferIn(0) = &H5C Then
                 If BufferIn(1) = &H5F Then
                     safeopen = &H5F
@@ -370,7 +370,7 @@ Public Class Form1
             ' The end of a manual move (&H4C) starts the polling again.
             If buffer(0) = &H4C Then
                 manualmove = False
-                Timer1.Start()
+                tmrPoll.Start()
             End If
 
             If BufferIn(0) = &H64 Then
@@ -508,15 +508,15 @@ Public Class Form1
             emptybuffer()
             System.Threading.Thread.Sleep(100)
 
-            Timer1.Enabled = True
-            Timer1.Start()
+            tmrPoll.Enabled = True
+            tmrPoll.Start()
             tmrPark.Start()
 
         Else
 
             btn_Connect.Text = "Connect Scope"
             isconnected = False
-            Timer1.Stop()
+            tmrPoll.Stop()
             tmrPark.Stop()
             disablecontrols()
 
@@ -566,14 +566,14 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
+    Private Sub btnExit_Click(sender As System.Object, e As System.EventArgs) Handles btnExit.Click
         Me.Close()
 
     End Sub
 
 
 
-    Private Sub btn_Raise_MouseDown1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Raise.Click
+    Private Sub btn_Raise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Raise.Click
         'Roof Open Sequence
 
         Dim roofdir As Byte
@@ -621,14 +621,14 @@ Public Class Form1
             End If
 
 
-            ' Timer1 is stopped before the move so its &H47 and &H48 polls, which DoEvents would
+            ' tmrPoll is stopped before the move so its &H47 and &H48 polls, which DoEvents would
             ' otherwise dispatch, do not interleave with the move commands.
-            Timer1.Stop()
+            tmrPoll.Stop()
 
             If limitchecks = False Then
                 Dim result As DialogResult = MessageBox.Show("The roof is about to open with no position check.", AppName, MessageBoxButtons.OKCancel)
                 If result = DialogResult.Cancel Then
-                    Timer1.Start()
+                    tmrPoll.Start()
                     Exit Sub
                 Else
                     roofdir = &H52
@@ -708,7 +708,7 @@ Public Class Form1
             sender.enabled = True
 
             ' Polling resumes only after the move has finished.
-            Timer1.Start()
+            tmrPoll.Start()
 
             aborting = False
 
@@ -724,12 +724,12 @@ Public Class Form1
             End If
 
 
-            Timer1.Stop()
+            tmrPoll.Stop()
 
             If limitchecks = False Then
                 Dim result As DialogResult = MessageBox.Show("The roof is about to close with no position check.", AppName, MessageBoxButtons.OKCancel)
                 If result = DialogResult.Cancel Then
-                    Timer1.Start()
+                    tmrPoll.Start()
                     Exit Sub
                 Else
                     roofdir = &H5C
@@ -805,7 +805,7 @@ Public Class Form1
             End If
 
             sender.enabled = True
-            Timer1.Start()
+            tmrPoll.Start()
             aborting = False
 
 
@@ -814,7 +814,7 @@ Public Class Form1
     End Sub
 
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub tmrPoll_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPoll.Tick
 
         Dim written As UInt32
 
@@ -831,7 +831,7 @@ Public Class Form1
             ' Polling stops while the controller reports a manual move (&H4B reply), until its end
             ' (&H4C) starts it again.
             If manualmove Then
-                Timer1.Stop()
+                tmrPoll.Stop()
                 Exit Sub
             End If
 
@@ -914,7 +914,7 @@ Public Class Form1
                 If lastweatherstate = True And weatherstate = False And weathershutdown = False Then
                     If chkShutdown.Checked = True Then
                         weathershutdown = True
-                        Button3_Click(sender, e)
+                        btnShutdown_Click(sender, e)
                     End If
                 End If
 
@@ -1184,7 +1184,7 @@ Public Class Form1
 
 
     ''' <summary>
-    ''' btn_Connect and Button1 stay enabled, so the user can still connect or exit.
+    ''' btn_Connect and btnExit stay enabled, so the user can still connect or exit.
     ''' </summary>
     Private Sub disablecontrols()
 
@@ -1206,7 +1206,7 @@ Public Class Form1
         lblClose.BackColor = Color.Gray
         lblState.Text = ""
 
-        Button2.Enabled = False
+        btnStartup.Enabled = False
         btnShutdown.Enabled = False
         btnSet.Enabled = False
         btn_alarm.Enabled = False
@@ -1245,7 +1245,7 @@ Public Class Form1
             btnPark.Enabled = False
         End If
 
-        Button2.Enabled = True
+        btnStartup.Enabled = True
         btnShutdown.Enabled = True
         btnSet.Enabled = True
         btn_alarm.Enabled = True
@@ -1274,7 +1274,7 @@ Public Class Form1
         isconnected = False
         disablecontrols()
         Application.DoEvents()
-        Timer1.Stop()
+        tmrPoll.Stop()
 
         'Deregister Pipe
         _connected2 = False
@@ -1292,7 +1292,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub btnStartup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStartup.Click
 
         'Startup
         'First checks if the scope is connected
@@ -1333,15 +1333,15 @@ Public Class Form1
         'Open roof
 
         If lblState.Text = "Closed" Then
-            ' The roof is opened only when the last Timer1 poll labelled it Closed.
-            btn_Raise_MouseDown1(sender, e)
+            ' The roof is opened only when the last poll labelled it Closed.
+            btn_Raise_Click(sender, e)
         End If
 
         ' The pier is raised after the roof routine returns. tmrPier sends the stop and restarts
-        ' Timer1.
+        ' tmrPoll.
         If chkPier.Checked = True Then
             If IsNumeric(txtPier.Text) Then
-                Timer1.Stop()
+                tmrPoll.Stop()
                 System.Threading.Thread.Sleep(1000)
 
 
@@ -1374,7 +1374,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShutdown.Click
+    Private Sub btnShutdown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShutdown.Click
 
         'Shutdown
         'Park scope
@@ -1424,7 +1424,7 @@ Public Class Form1
             ' lowering time is up.
             piermoving = True
 
-            Timer1.Stop()
+            tmrPoll.Stop()
             System.Threading.Thread.Sleep(1000)
 
             ' &H32/4 starts lowering, and tmrPierDown sends &H34/4 to stop.
@@ -1446,14 +1446,14 @@ Public Class Form1
         End If
 
 
-        ' Timer1 is stopped during the pier step, so lblState may read "Pier Lowering" here; the
-        ' last poll's roofstate tells whether the roof is open. btn_Raise_MouseDown1 takes its
+        ' tmrPoll is stopped during the pier step, so lblState may read "Pier Lowering" here; the
+        ' last poll's roofstate tells whether the roof is open. btn_Raise_Click takes its
         ' direction from the &H46 reply, so it is called only for an open roof.
         If roofstate = 2 Then
-            btn_Raise_MouseDown1(sender, Nothing)
+            btn_Raise_Click(sender, Nothing)
         End If
 
-        Timer1.Start()
+        tmrPoll.Start()
         aborting = False
 
         lblPark.Text = "Parked"
@@ -1502,7 +1502,7 @@ Public Class Form1
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
 
-            Timer1.Start()
+            tmrPoll.Start()
         Else
             secondcount += 1
         End If
@@ -1535,7 +1535,7 @@ Public Class Form1
             _write1 = AHid_Write(_OBS_OUT_PIPE, BufferOut, _repSize1, written)
             emptybuffer()
             ' This is the only place piermoving is cleared. It ends the wait loop in
-            ' Button3_Click.
+            ' btnShutdown_Click.
             piermoving = False
 
 
@@ -1549,7 +1549,7 @@ Public Class Form1
 
         Dim written As UInt32
 
-        ' r5state tracks only this button. The relay-5 switching in btn_Raise_MouseDown1 changes
+        ' r5state tracks only this button. The relay-5 switching in btn_Raise_Click changes
         ' lbl12v but not r5state.
         If r5state Then
             fillbuffer(&H34, &H5, 0, 0, 0)
@@ -1568,12 +1568,12 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Pier jog: pressing sends &amp;H32/3 and releasing sends &amp;H34/3. Timer1 is paused between
+    ''' Pier jog: pressing sends &amp;H32/3 and releasing sends &amp;H34/3. tmrPoll is paused between
     ''' the two and restarted on mouse up.
     ''' </summary>
     Private Sub btnRaise_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnRaise.MouseDown
 
-        Timer1.Stop()
+        tmrPoll.Stop()
 
         If loggingenabled Then
             Dim writer As StreamWriter = New StreamWriter(logfile, True)
@@ -1606,7 +1606,7 @@ Public Class Form1
         emptybuffer()
 
 
-        Timer1.Start()
+        tmrPoll.Start()
 
     End Sub
 
@@ -1616,7 +1616,7 @@ Public Class Form1
     ''' </summary>
     Private Sub btnLower_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles btnLower.MouseDown
 
-        Timer1.Stop()
+        tmrPoll.Stop()
 
         If loggingenabled Then
             Dim writer As StreamWriter = New StreamWriter(logfile, True)
@@ -1651,7 +1651,7 @@ Public Class Form1
         emptybuffer()
 
 
-        Timer1.Start()
+        tmrPoll.Start()
 
     End Sub
 

@@ -1,6 +1,6 @@
 Namespace FensaNix
 ''' <summary>
-''' Shown by Form1.Timer1_Tick when an armed alarm input trips; OK closes it.
+''' Shown by Form1.tmrPoll_Tick when an armed alarm input trips; OK closes it.
 ''' </summary>
 Public Class frmalarm
 
