@@ -55,7 +55,7 @@ Namespace ASCOM.FensaNix
         Friend Shared driverID As String = "ASCOM.FensaNix.Dome"
         Private Shared driverDescription As String = "FensaNix Dome"
         Private Shared drivertitle As String = "FensaNix v1.6"
-        Const VendorID As Long = 1240
+        Const VendorID As Long = &H4D8
         Const ProductID As Long = &HF53B
 
         Friend Shared comPortProfileName As String = "COM Port" 'Constants used for Profile persistence
@@ -283,8 +283,6 @@ Namespace ASCOM.FensaNix
                     If debug = True Then
                         LogLine("Connected Set")
                     End If
-
-                    Dim Read1(8) As Byte
 
 
                     ' msgwnd holds the pipe handles and connection flags that every later read and
@@ -634,7 +632,7 @@ Namespace ASCOM.FensaNix
             Dim BytesWritten As UInteger
             Dim ignoresafe1 As Boolean
             Dim ignoresafe2 As Boolean
-            Dim addOnePerIter As Integer
+            Dim safestate As Integer
             Dim BytesRead As UInteger
 
 
@@ -714,43 +712,43 @@ Namespace ASCOM.FensaNix
                     Thread.Sleep(100)
                     Dim echowait As Date = Date.Now.AddSeconds(1)
                     While (BufferIn8(0) <> 72) And Date.Now < echowait
-                        Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
+                        message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
                     End While
-                    ' addOnePerIter only ever holds 1 or 2 here, and 2 means the move is refused.
+                    ' safestate only ever holds 1 or 2 here, and 2 means the move is refused.
                     ' No echo within a second refuses it. Otherwise each sensor is tested against
                     ' its Safe flag. With the flag "False", a 1 in that byte blocks the move. With
                     ' "True", a 0 blocks it. Any other byte value blocks nothing. Example: Safe1
                     ' "False" and Safe2 "True" with reply bytes 1 and 2 of 0 and 1 lets the close go
                     ' ahead, but 0 and 0 throws.
-                    addOnePerIter = 1
+                    safestate = 1
                     If BufferIn8(0) <> 72 Then
-                        addOnePerIter = 2
+                        safestate = 2
                     End If
                     If BufferIn8(1) = 1 Then
                         If ignoresafe1 = False Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     If BufferIn8(2) = 1 Then
                         If ignoresafe2 = False Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     If BufferIn8(1) = 0 Then
                         If ignoresafe1 = True Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     If BufferIn8(2) = 0 Then
                         If ignoresafe2 = True Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     emptybufferin()
                     ' inprogress is cleared before the refusal, so ShutterStatus stops reporting
                     ' moving. If the pier is configured, it has already been lowered by this
                     ' point.
-                    If addOnePerIter = 2 Then
+                    If safestate = 2 Then
                         inprogress = False
                         Throw New InvalidOperationException
                     End If
@@ -770,7 +768,7 @@ Namespace ASCOM.FensaNix
                     While (loopcont = True)
                         loopiter = 1
                         Do
-                            Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
+                            message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
 
                             ' A 38 ends the wait and the roof is marked closed. A 98, or
                             ' tmrobsbool being set, clears inprogress and returns at once, leaving
@@ -830,7 +828,7 @@ Namespace ASCOM.FensaNix
             Dim BytesWritten As UInteger
             Dim ignoresafe1 As Boolean
             Dim ignoresafe2 As Boolean
-            Dim addOnePerIter As Integer
+            Dim safestate As Integer
             Dim BytesRead As UInteger
 
             If connectedState = True Then
@@ -862,39 +860,39 @@ Namespace ASCOM.FensaNix
 
                     Dim echowait As Date = Date.Now.AddSeconds(1)
                     While (BufferIn8(0) <> 72) And Date.Now < echowait
-                        Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
+                        message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
                     End While
                     ' Same rule as in CloseShutter: no echo within a second refuses, a "False" Safe
                     ' flag refuses on a 1 in its byte, a "True" flag refuses on a 0.
-                    addOnePerIter = 1
+                    safestate = 1
                     If BufferIn8(0) <> 72 Then
-                        addOnePerIter = 2
+                        safestate = 2
                     End If
                     If BufferIn8(1) = 1 Then
                         If ignoresafe1 = False Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     If BufferIn8(2) = 1 Then
                         If ignoresafe2 = False Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
                     End If
                     If BufferIn8(1) = 0 Then
                         If ignoresafe1 = True Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
 
                     End If
                     If BufferIn8(2) = 0 Then
                         If ignoresafe2 = True Then
-                            addOnePerIter = 2
+                            safestate = 2
                         End If
 
                     End If
                     emptybufferin()
 
-                    If addOnePerIter = 2 Then
+                    If safestate = 2 Then
                         inprogress = False
                         Throw New InvalidOperationException
                     End If
@@ -916,7 +914,7 @@ Namespace ASCOM.FensaNix
                     While (loopcont = True)
                         loopiter = 1
                         Do
-                            Dim bReturn As Boolean = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
+                            message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, 8, BytesRead)
 
                             ' A 37 ends the wait. A 98 clears inprogress and returns at once, with
                             ' the pier not raised and the cached state unchanged. Running out of
@@ -1015,9 +1013,8 @@ Namespace ASCOM.FensaNix
         ''' </summary>
         Public ReadOnly Property ShutterStatus() As ASCOM.DeviceInterface.ShutterState Implements IDomeV2.ShutterStatus
             Get
-                ' This local has the same name as the enum type, which is why the enum is written
-                ' fully qualified below. It holds 1 for closed and 2 for open.
-                Dim ShutterState As Integer
+                ' roofstate holds 1 for closed and 2 for open.
+                Dim roofstate As Integer
                 Dim loopcont As Boolean = True
                 Dim BytesWritten As UInteger
                 Dim BytesRead As UInteger
@@ -1038,12 +1035,7 @@ Namespace ASCOM.FensaNix
                             loopint = 1000
                             loopcont = True
                             While (BufferIn8(0) <> 71)
-                                Dim x As Integer
-                                Dim bReturn As Boolean = False
-                                x = message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, msgwnd._repSize2, BytesRead)
-                                If x > 0 Then
-                                    bReturn = True
-                                End If
+                                message.AHid_Read(msgwnd._OBS_IN_PIPE, BufferIn8, msgwnd._repSize2, BytesRead)
                                 loopint = loopint - 1
                                 If loopint <= 0 Then
                                     loopcont = False
@@ -1061,11 +1053,11 @@ Namespace ASCOM.FensaNix
                                 ' A 1 in byte 1 means closed and anything else means open. The
                                 ' lamps swap colour to match, with green on the active state.
                                 If BufferIn8(1) = 1 Then
-                                    ShutterState = 1
+                                    roofstate = 1
                                     msgwnd.lblOpen.BackColor = Color.DarkRed
                                     msgwnd.LblClose.BackColor = Color.Green
                                 Else
-                                    ShutterState = 2
+                                    roofstate = 2
                                     msgwnd.lblOpen.BackColor = Color.Green
                                     msgwnd.LblClose.BackColor = Color.DarkRed
                                 End If
@@ -1075,14 +1067,14 @@ Namespace ASCOM.FensaNix
 
                                 lastdomestate = domeShutterState
 
-                                If ShutterState = 2 Then
+                                If roofstate = 2 Then
                                     TL.LogMessage("ShutterStatus", ASCOM.DeviceInterface.ShutterState.shutterOpen.ToString)
                                     If debug = True Then
                                         LogLine("ShutterStatus Open")
                                     End If
                                     domeShutterState = True
                                     ShutterStatus = ASCOM.DeviceInterface.ShutterState.shutterOpen
-                                Else ' ShutterState = CLOSED 
+                                Else ' roofstate = 1, closed
                                     TL.LogMessage("ShutterStatus", ASCOM.DeviceInterface.ShutterState.shutterClosed.ToString)
                                     If debug = True Then
                                         LogLine("ShutterStatus Closed")
@@ -1329,8 +1321,8 @@ Namespace ASCOM.FensaNix
         ''' missing but throws when the folder does not exist, and the File.Exists result is
         ''' discarded. WriteLine plus vbCrLf leaves a blank line after each entry.
         ''' </summary>
-        Private Sub LogLine(text As [String])
-            Dim path As [String] = "C:\logrmp\logfile.txt"
+        Private Sub LogLine(text As String)
+            Dim path As String = "C:\logrmp\logfile.txt"
 
             File.Exists(path)
             ' This text is always added, making the file longer over time

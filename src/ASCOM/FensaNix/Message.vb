@@ -263,9 +263,9 @@ Public Class message
 
         ' DeviceType must be set before WriteValue so the value is stored under the Dome driver
         ' profile.
-        Dim observer As New Profile
+        Dim driverProfile As New Profile
 
-        observer.DeviceType = "Dome"
+        driverProfile.DeviceType = "Dome"
 
         '------------REQUEST THE STATE----------------------
         fillbuffer(Asc("G"))
@@ -289,18 +289,18 @@ Public Class message
         ' sets them again for states 1 and 2.
         Try
             If roofstate = 1 Then
-                observer.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "True") 'THE DOME IS OPEN
+                driverProfile.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "True") 'THE DOME IS OPEN
                 lblOpen.BackColor = Color.DarkRed
                 LblClose.BackColor = Color.Green
             ElseIf roofstate = 2 Then
-                observer.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "False") 'DOME IS CLOSED
+                driverProfile.WriteValue("ASCOM.FensaNix.Dome", "DomeState", "False") 'DOME IS CLOSED
                 lblOpen.BackColor = Color.Green
                 LblClose.BackColor = Color.DarkRed
             End If
         Catch ex As Exception
 
         End Try
-        observer.Dispose()
+        driverProfile.Dispose()
 
 
         '---------------------VALDANIA ROOF STATUS---------------------------
